@@ -9,7 +9,7 @@ Imports System.Runtime.InteropServices
 Imports CrystalDecisions.Shared
 Imports CrystalDecisions.CrystalReports.Engine
 
-Module mInit
+Public Module mInit
 #Region "MsgBox Buttons"
     ''' <summary>
     ''' mShowMessage maps these to a MessageBox icon. WARN shows a warning, STOP and ERROR an error,
