@@ -76,17 +76,11 @@ Namespace Excel
     End Class
 
     ''' <summary>
-    ''' A sheet: its cell values and column widths
+    ''' A sheet: its cell values
     ''' </summary>
     Public Class Worksheet
         Private ReadOnly mCells As New Dictionary(Of Tuple(Of Integer, Integer), Object)
-        Public ReadOnly ColumnWidths As New Dictionary(Of Integer, Double)
-
-        Public ReadOnly Property Columns As Range
-            Get
-                Return New Range(Me, 0)
-            End Get
-        End Property
+        Public ReadOnly Property Columns As New Range
 
         Public Property Cells(ByVal row As Integer, ByVal col As Integer) As Object
             Get
@@ -113,38 +107,20 @@ Namespace Excel
     End Class
 
     ''' <summary>
-    ''' The columns of a sheet: all of them (column 0), or one column by letter
+    ''' A sheet's columns. The plain-text file keeps no column widths, so setting or fitting them
+    ''' changes nothing that is saved.
     ''' </summary>
     Public Class Range
-        Private ReadOnly mSheet As Worksheet
-        Private ReadOnly mCol As Integer
-
-        Public Sub New(ByVal sheet As Worksheet, ByVal col As Integer)
-            mSheet = sheet
-            mCol = col
-        End Sub
-
         Public Function Item(ByVal column As String) As Range
-            Return New Range(mSheet, Asc(column.ToUpper()) - Asc("A") + 1)
+            Return Me
         End Function
 
         Public WriteOnly Property ColumnWidth As Double
             Set(ByVal value As Double)
-                mSheet.ColumnWidths(mCol) = value
             End Set
         End Property
 
-        ''' <summary>
-        ''' Sets each written column's width to its longest value
-        ''' </summary>
         Public Sub AutoFit()
-            For col As Integer = 1 To mSheet.MaxCol
-                Dim width As Integer = 0
-                For row As Integer = 1 To mSheet.MaxRow
-                    width = Math.Max(width, (mSheet.Cells(row, col) & String.Empty).Length)
-                Next
-                mSheet.ColumnWidths(col) = width
-            Next
         End Sub
     End Class
 End Namespace
