@@ -39,6 +39,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub KeepsOneMdiChildAName()
+        mStrTitleFormVN = "Phần mềm"
         Using parent As New Form With {.IsMdiContainer = True}
             parent.Show()
             Dim first As New Form With {.Name = "frmList"}
@@ -47,7 +48,7 @@ Public Class FormTests
             mShowMDI(New Form With {.Name = "frmOther"}, parent)
             Assert.True(first.IsDisposed)
             Assert.Equal(2, parent.MdiChildren.Length)
-            Assert.Equal(mStrTitleFormVN, parent.MdiChildren(0).Text)
+            Assert.Equal("Phần mềm", parent.MdiChildren(0).Text)
         End Using
     End Sub
 
