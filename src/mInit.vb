@@ -207,7 +207,7 @@ Public Module mInit
             ' The vi-VN culture uses decimal "," and group ".", matching the module defaults used
             ' by mFormatNumber.
             Application.CurrentCulture = New System.Globalization.CultureInfo("vi-VN")
-            Application.CurrentCulture.DateTimeFormat.ShortTimePattern = "dd/MM/yyyy"
+            Application.CurrentCulture.DateTimeFormat.ShortDatePattern = "dd/MM/yyyy"
         Catch ex As Exception
             mShowException(ex)
         End Try
@@ -432,7 +432,7 @@ Public Module mInit
     ''' Cập nhật title cho ContextMenuStrip
     ''' </summary>
     Public Sub mSetTextContextMenuItem(ByVal contextMenu As ContextMenuStrip)
-        For Each mnuItem As ToolStripMenuItem In contextMenu.Items
+        For Each mnuItem As ToolStripItem In contextMenu.Items
             mnuItem.Text = mGetTextControl(mnuItem.Name, mStrLang, mnuItem.Text)
         Next
     End Sub
@@ -472,13 +472,13 @@ Public Module mInit
                     Case "CHECKRIGHTNONE"
                 End Select
             ElseIf TypeOf (ctr) Is ContextMenuStrip Then
-                For Each mnuItem As ToolStripMenuItem In CType(ctr, ContextMenuStrip).Items
+                For Each mnuItem As ToolStripItem In CType(ctr, ContextMenuStrip).Items
                     Select Case mnuItem.Tag & String.Empty
                         Case "0"
                             If rightEnt.isAdd Or rightEnt.isEdit Then
-                                ctr.Enabled = True
+                                mnuItem.Enabled = True
                             Else
-                                ctr.Enabled = False
+                                mnuItem.Enabled = False
                             End If
                         Case "PEMISSIONADD", "TMP_THEMMOI"
                             mnuItem.Enabled = rightEnt.isAdd
@@ -492,13 +492,13 @@ Public Module mInit
                     End Select
                 Next
             ElseIf TypeOf (ctr) Is MenuStrip Then
-                For Each mnuItem As ToolStripMenuItem In CType(ctr, MenuStrip).Items
+                For Each mnuItem As ToolStripItem In CType(ctr, MenuStrip).Items
                     Select Case mnuItem.Tag & String.Empty
                         Case "0"
                             If rightEnt.isAdd Or rightEnt.isEdit Then
-                                ctr.Enabled = True
+                                mnuItem.Enabled = True
                             Else
-                                ctr.Enabled = False
+                                mnuItem.Enabled = False
                             End If
                         Case "PEMISSIONADD", "TMP_THEMMOI"
                             mnuItem.Enabled = rightEnt.isAdd
@@ -515,7 +515,7 @@ Public Module mInit
                 mSetRightContainer(ctr, String.Empty)
             ElseIf TypeOf (ctr) Is GroupBox Then
                 mSetRightContainer(ctr, String.Empty)
-            ElseIf TypeOf (ctr) Is SplitterPanel Then
+            ElseIf TypeOf (ctr) Is SplitContainer Then
                 mSetRightContainer(ctr, String.Empty)
             ElseIf TypeOf (ctr) Is TabControl Then
                 mSetRightContainer(ctr, String.Empty)
@@ -608,6 +608,8 @@ Public Module mInit
                 mSetButtonContainerEnableChanged(ctr, String.Empty)
             ElseIf TypeOf (ctr) Is GroupBox Then
                 mSetButtonContainerEnableChanged(ctr, String.Empty)
+            ElseIf TypeOf (ctr) Is SplitContainer Then
+                mSetButtonContainerEnableChanged(ctr, String.Empty)
             End If
         Next
     End Sub
@@ -668,7 +670,7 @@ Public Module mInit
         End If
         Dim ent As AuthoritiesEntity = AuthoritiesBus.getItemByKey(mUserID, mItemID)
         Dim rightEnt As RightEntity = RightBus.getItemRightByValue(ent.rightValue)
-        For Each mnuItem As ToolStripMenuItem In contextMenu.Items
+        For Each mnuItem As ToolStripItem In contextMenu.Items
             Select Case mnuItem.Tag & String.Empty
                 Case "PEMISSIONADD", "TMP_THEMMOI"
                     mnuItem.Enabled = rightEnt.isAdd
@@ -834,7 +836,7 @@ Public Module mInit
                 ' Groups are peeled off the right in threes. Example under vi-VN with etc = 2:
                 ' 1234567.891 becomes "1234567,891", the loop builds ".234.567" and leaves "1",
                 ' and the result is "1.234.567,89". Extra decimals are cut, not rounded.
-                While Len(strInteger) > 3
+                While Len(strInteger.TrimStart("-"c)) > 3
                     If strFormat = String.Empty Then
                         strFormat = strFormat & mChrDigitGroup & Right(strInteger, 3)
                     Else
@@ -856,7 +858,7 @@ Public Module mInit
             Else
                 strInteger = strTmp
                 strFormat = String.Empty
-                While Len(strInteger) > 3
+                While Len(strInteger.TrimStart("-"c)) > 3
                     If strFormat = String.Empty Then
                         strFormat = strFormat & mChrDigitGroup & Right(strInteger, 3)
                     Else
@@ -933,7 +935,9 @@ Public Module mInit
             r.Y = r.Y + 2
             r.Height = r.Height / 2 - 2
             r.Width = r.Width - 2
-            e.Graphics.FillRectangle(New SolidBrush(backgroundColor), r)
+            Using brush As New SolidBrush(backgroundColor)
+                e.Graphics.FillRectangle(brush, r)
+            End Using
             Dim stringFormat As New StringFormat()
             stringFormat.Alignment = StringAlignment.Center
             stringFormat.LineAlignment = StringAlignment.Center
@@ -943,7 +947,10 @@ Public Module mInit
             Else
                 fnt = dg.ColumnHeadersDefaultCellStyle.Font
             End If
-            e.Graphics.DrawString(text, fnt, New SolidBrush(fontColor), r, stringFormat)
+            Using brush As New SolidBrush(fontColor)
+                e.Graphics.DrawString(text, fnt, brush, r, stringFormat)
+            End Using
+            If fontBold Then fnt.Dispose()
         Catch ex As Exception
             Throw ex
         End Try
@@ -1015,6 +1022,7 @@ Public Module mInit
         Else
             dblValueLeft = CDbl(strNum.Substring(0, intIndex))
         End If
+        If strNum.StartsWith("-") Then dblValueRight = -dblValueRight
 
         If strObj.ToString.IndexOf("(") >= 0 Then
             Return (dblValueLeft + dblValueRight) * -1
@@ -1046,7 +1054,7 @@ Public Module mInit
         strRetID += Right("0" + Now.Hour.ToString(), 2)
         strRetID += Right("0" + Now.Minute.ToString(), 2)
         strRetID += Right("0" + Now.Second.ToString(), 2)
-        Dim random As New Random
+        Static random As New Random
         Dim intRandom As Integer
         Dim strRandom As String
         Dim strIndex As String = String.Empty

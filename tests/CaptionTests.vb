@@ -50,6 +50,7 @@ Public Class CaptionTests
     Public Sub CaptionsMenusButtonsAndPlainControls()
         Using menu As New ContextMenuStrip, btn As New Button, lbl As New Label
             menu.Items.Add(New ToolStripMenuItem With {.Name = "mnuCopy"})
+            menu.Items.Add(New ToolStripSeparator)
             mSetTextContextMenuItem(menu)
             Assert.Equal("Sao chép", menu.Items(0).Text)
             mStrLang = "EN"

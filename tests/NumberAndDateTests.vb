@@ -12,12 +12,15 @@ Public Class NumberAndDateTests
         Assert.Equal("1.234.567", mFormatNumber(1234567.891, 0))
         Assert.Equal("1.234,00", mFormatNumber(1234, 2))
         Assert.Equal("0", mFormatNumber(0))
+        Assert.Equal("-123.456", mFormatNumber(-123456))
+        Assert.Equal("-123.456,50", mFormatNumber(-123456.5, 2))
     End Sub
 
     <Fact>
     Public Sub ReadsNumbersWrittenWithTheSettingsSeparators()
         Assert.Equal(-1234.56, mGetNumberDouble("(1.234,56"))
         Assert.Equal(0.5, mGetNumberDouble(",5"))
+        Assert.Equal(-1.5, mGetNumberDouble("-1,5"))
         Assert.Equal(1, mGetNumberDouble("1,123456"))
         Assert.Equal(0, mGetNumberDouble(" "))
         Assert.Equal("1234.5", mGetNumBerSQL("1.234,5"))

@@ -13,8 +13,12 @@ Public Class RightTests
         Dim pnl As New Panel With {.Name = "pnlButtons"}
         pnl.Controls.Add(New Button With {.Name = "btnDelete", .Tag = "PEMISSIONDELETE"})
         pnl.Controls.Add(New Button With {.Name = "btnPrint", .Tag = "TMP_IN"})
+        Dim split As New SplitContainer
+        split.Panel2.Controls.Add(New Button With {.Name = "btnSplitPrint", .Tag = "TMP_IN"})
+        Dim menu As New MenuStrip With {.Name = "mnuMain"}
+        menu.Items.AddRange({New ToolStripMenuItem With {.Tag = "0"}, New ToolStripSeparator})
         frm.Controls.AddRange({New Button With {.Name = "btnSave", .Tag = "0"}, New Button With {.Name = "btnAdd", .Tag = "PEMISSIONADD", .Enabled = False},
-                               New Button With {.Name = "btnClose", .Tag = "CHECKRIGHTNONE", .Enabled = False}, pnl})
+                               New Button With {.Name = "btnClose", .Tag = "CHECKRIGHTNONE", .Enabled = False}, pnl, split, menu})
         Return frm
     End Function
 
@@ -31,6 +35,10 @@ Public Class RightTests
                 Assert.Equal(user = "boss", Enabled(frm, "btnSave"))
                 Assert.Equal(user = "boss", Enabled(frm, "btnDelete"))
                 Assert.Equal(user = "boss", Enabled(frm, "btnPrint"))
+                Assert.Equal(user = "boss", Enabled(frm, "btnSplitPrint"))
+                Dim menu As MenuStrip = frm.Controls.Find("mnuMain", False)(0)
+                Assert.True(menu.Enabled)
+                Assert.Equal(user = "boss", menu.Items(0).Enabled)
                 Assert.False(Enabled(frm, "btnClose"))
             End Using
         Next
@@ -45,6 +53,7 @@ Public Class RightTests
             Assert.False(Enabled(frm, "btnAdd"))
             Assert.False(Enabled(frm, "btnDelete"))
             Assert.False(Enabled(frm, "btnPrint"))
+            Assert.False(Enabled(frm, "btnSplitPrint"))
         End Using
     End Sub
 
@@ -55,6 +64,7 @@ Public Class RightTests
             menu.Items.Add(New ToolStripMenuItem With {.Tag = "PEMISSIONEDIT", .Enabled = False})
             menu.Items.Add(New ToolStripMenuItem With {.Tag = "PEMISSIONPRINT"})
             menu.Items.Add(New ToolStripMenuItem With {.Tag = "CHECKRIGHTNONE", .Enabled = False})
+            menu.Items.Add(New ToolStripSeparator)
             mSetRightContextMenu(menu, "FRM_VOUCHER")
             Assert.True(menu.Items(0).Enabled)
             Assert.False(menu.Items(1).Enabled)
