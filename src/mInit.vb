@@ -806,21 +806,21 @@ Public Module mInit
     ''' <summary>
     ''' Định dạng số
     ''' </summary>
-    Public Function mFormatNumber(ByVal _strObj As Double, Optional ByVal etc As Integer = 0) As String
+    Public Function mFormatNumber(ByVal dblNumber As Double, Optional ByVal digitDecimal As Integer = 0) As String
         Try
             ' The input is split on the current culture's decimal separator, but the output uses
             ' mChrDecimal and mChrDigitGroup. These must agree with Application.CurrentCulture,
             ' which is vi-VN after mInitConfig and en-US between mSetSystemInfo_E and
             ' mSetSystemInfo_V.
             Dim chrDecimal As String = Application.CurrentCulture.NumberFormat.NumberDecimalSeparator
-            If _strObj.ToString = String.Empty Then Return String.Empty
-            If IsNumeric(_strObj) AndAlso _strObj = 0 Then _strObj = "0"
-            Dim strInteger, strAfterEtc, strFormat, strTmp As String
+            If dblNumber.ToString = String.Empty Then Return String.Empty
+            If IsNumeric(dblNumber) AndAlso dblNumber = 0 Then dblNumber = "0"
+            Dim strInteger, strResult, strFormat, strTmp As String
             Dim i As Integer
             Dim blnCheckIsInteger As Boolean = True
-            strAfterEtc = String.Empty
+            strResult = String.Empty
 
-            strTmp = _strObj.ToString.Replace("(", "")
+            strTmp = dblNumber.ToString.Replace("(", "")
             ' Kiem tra separator
             For i = 0 To strTmp.Length - 1
                 If strTmp(i) = chrDecimal Then
@@ -833,27 +833,25 @@ Public Module mInit
                 Dim strSplit() As String = Split(strTmp, chrDecimal)
                 strInteger = strSplit(0)
                 strFormat = String.Empty
-                ' Groups are peeled off the right in threes. Example under vi-VN with etc = 2:
-                ' 1234567.891 becomes "1234567,891", the loop builds ".234.567" and leaves "1",
-                ' and the result is "1.234.567,89". Extra decimals are cut, not rounded.
+                ' Groups are peeled off the right in threes. Example under vi-VN with digitDecimal
+                ' = 2: 1234567.891 becomes "1234567,891", the loop builds ".234.567" and leaves
+                ' "1", and the result is "1.234.567,89". Extra decimals are cut, not rounded.
                 While Len(strInteger.TrimStart("-"c)) > 3
                     If strFormat = String.Empty Then
                         strFormat = strFormat & mChrDigitGroup & Right(strInteger, 3)
                     Else
-                        If strFormat <> String.Empty Then
-                            strFormat = mChrDigitGroup & Right(strInteger, 3) & strFormat
-                        End If
+                        strFormat = mChrDigitGroup & Right(strInteger, 3) & strFormat
                     End If
                     strInteger = strInteger.Substring(0, Len(strInteger) - 3)
                 End While
-                If (strSplit.Length - 1) > 0 And etc > 0 And Len(strInteger) > 0 Then
-                    strAfterEtc = strInteger & strFormat & mChrDecimal & Left(strSplit(1) & "000000000", etc) ' set thap phan
-                ElseIf (strSplit.Length - 1) > 0 And etc > 0 And Len(strInteger) = 0 Then
-                    strAfterEtc = Right(strFormat, Len(strFormat) - 1) & mChrDecimal & Left(strSplit(1) & "000000000", etc) ' set thap phan
-                ElseIf (strSplit.Length - 1) > 0 And etc = 0 And Len(strInteger) > 0 Then
-                    strAfterEtc = strInteger & strFormat
-                ElseIf (strSplit.Length - 1) > 0 And etc = 0 And Len(strInteger) = 0 Then
-                    strAfterEtc = Right(strFormat, Len(strFormat) - 1)
+                If (strSplit.Length - 1) > 0 And digitDecimal > 0 And Len(strInteger) > 0 Then
+                    strResult = strInteger & strFormat & mChrDecimal & Left(strSplit(1) & "000000000", digitDecimal) ' set thap phan
+                ElseIf (strSplit.Length - 1) > 0 And digitDecimal > 0 And Len(strInteger) = 0 Then
+                    strResult = Right(strFormat, Len(strFormat) - 1) & mChrDecimal & Left(strSplit(1) & "000000000", digitDecimal) ' set thap phan
+                ElseIf (strSplit.Length - 1) > 0 And digitDecimal = 0 And Len(strInteger) > 0 Then
+                    strResult = strInteger & strFormat
+                ElseIf (strSplit.Length - 1) > 0 And digitDecimal = 0 And Len(strInteger) = 0 Then
+                    strResult = Right(strFormat, Len(strFormat) - 1)
                 End If
             Else
                 strInteger = strTmp
@@ -862,29 +860,27 @@ Public Module mInit
                     If strFormat = String.Empty Then
                         strFormat = strFormat & mChrDigitGroup & Right(strInteger, 3)
                     Else
-                        If strFormat <> String.Empty Then
-                            strFormat = mChrDigitGroup & Right(strInteger, 3) & strFormat
-                        End If
+                        strFormat = mChrDigitGroup & Right(strInteger, 3) & strFormat
                     End If
                     strInteger = strInteger.Substring(0, Len(strInteger) - 3)
                 End While
-                ' A whole number still gets etc zeros, at most nine of them: 1234 with etc = 2
-                ' gives "1.234,00".
-                If etc > 0 And Len(strInteger) > 0 Then
-                    strAfterEtc = strInteger & strFormat & mChrDecimal & Left("000000000" & "", etc)
-                ElseIf etc > 0 And Len(strInteger) = 0 Then
-                    strAfterEtc = Right(strFormat, Len(strFormat) - 1) & mChrDecimal & Left("000000000" & "", etc)
-                ElseIf etc = 0 And Len(strInteger) > 0 Then
-                    strAfterEtc = strInteger & strFormat
-                ElseIf etc = 0 And Len(strInteger) = 0 Then
-                    strAfterEtc = Right(strFormat, Len(strFormat) - 1)
+                ' A whole number still gets digitDecimal zeros, at most nine of them: 1234 with
+                ' digitDecimal = 2 gives "1.234,00".
+                If digitDecimal > 0 And Len(strInteger) > 0 Then
+                    strResult = strInteger & strFormat & mChrDecimal & Left("000000000", digitDecimal)
+                ElseIf digitDecimal > 0 And Len(strInteger) = 0 Then
+                    strResult = Right(strFormat, Len(strFormat) - 1) & mChrDecimal & Left("000000000", digitDecimal)
+                ElseIf digitDecimal = 0 And Len(strInteger) > 0 Then
+                    strResult = strInteger & strFormat
+                ElseIf digitDecimal = 0 And Len(strInteger) = 0 Then
+                    strResult = Right(strFormat, Len(strFormat) - 1)
                 End If
             End If
 
-            If _strObj.ToString.IndexOf("(") >= 0 Then
-                strAfterEtc = "(" & strAfterEtc & "" & ""
+            If dblNumber.ToString.IndexOf("(") >= 0 Then
+                strResult = "(" & strResult
             End If
-            Return strAfterEtc
+            Return strResult
         Catch ex As Exception
             mShowException(ex)
         End Try
