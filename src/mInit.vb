@@ -1218,12 +1218,10 @@ Public Module mInit
                                   Optional ByVal frmViewer As Form = Nothing)
         Try
             Try
-                Dim objPrinter As DiskFileDestinationOptions
+                Dim diskFileOptions As DiskFileDestinationOptions
                 Dim myExportOptions As ExportOptions
-                Dim myExcelFormatOptions As ExcelFormatOptions
 
-                objPrinter = New DiskFileDestinationOptions
-                myExcelFormatOptions = New ExcelFormatOptions
+                diskFileOptions = New DiskFileDestinationOptions
                 ' Only "screen" and "excel" do anything, and "screen" needs frmViewer. Excel
                 ' output always overwrites Report.xls in mStrReportFolder.
                 Select Case typePrintout.ToLower()
@@ -1231,12 +1229,12 @@ Public Module mInit
                         frmViewer.Show()
                     Case "printer"
                     Case "excel"
-                        objPrinter.DiskFileName = mStrReportFolder + "Report.xls"
+                        diskFileOptions.DiskFileName = mStrReportFolder + "Report.xls"
                         myExportOptions = rpt.ExportOptions
                         With myExportOptions
                             .ExportDestinationType = ExportDestinationType.DiskFile
                             .ExportFormatType = ExportFormatType.Excel
-                            .DestinationOptions = objPrinter
+                            .DestinationOptions = diskFileOptions
                         End With
                         rpt.Export()
                         System.Diagnostics.Process.Start(mStrReportFolder + "Report.xls")
@@ -1369,13 +1367,13 @@ Public Module mInit
         ' Excel is driven under en-US. There is no Try in this function, so an exception before
         ' mSetSystemInfo_V at the end leaves the thread on en-US.
         mSetSystemInfo_E()
-        'C.1 create woorkbook
+        ' create workbook
         wb = app.Workbooks.Add
         ws = CType(wb.ActiveSheet, Excel.Worksheet)
         Dim colIndex As Integer = 0
         Dim rowIndex As Integer = 0
 
-        '1. Columns format
+        ' Columns format
         app.Columns.Item("A").ColumnWidth = "6"
         app.Columns.Item("B").ColumnWidth = "6"
         app.Columns.Item("C").ColumnWidth = "6"
@@ -1391,40 +1389,38 @@ Public Module mInit
         Next
         ws.Columns.AutoFit()
 
-        '4. Save to excel file
-        Dim strFolder As String = mStrReportFolder + "Report_" + Now.Year.ToString() + Now.Month.ToString() + Now.Day.ToString() + Now.Hour.ToString() + Now.Minute.ToString() + Now.Millisecond.ToString() + ".xls"
-        Dim strResult As Boolean = False
+        ' Save to excel file
+        Dim strFile As String = mStrReportFolder + "Report_" + Now.Year.ToString() + Now.Month.ToString() + Now.Day.ToString() + Now.Hour.ToString() + Now.Minute.ToString() + Now.Millisecond.ToString() + ".xls"
         Try
-            Dim strTmp As FileStream = File.OpenWrite(strFolder)
-            strTmp.Close()
+            Dim stream As FileStream = File.OpenWrite(strFile)
+            stream.Close()
         Catch ex As Exception
-            strResult = False
         End Try
         ' An existing file with the same name is deleted so SaveCopyAs writes a fresh one.
-        If File.Exists(strFolder) Then
-            File.Delete(strFolder)
+        If File.Exists(strFile) Then
+            File.Delete(strFile)
         End If
-        wb.SaveCopyAs(strFolder)
+        wb.SaveCopyAs(strFile)
 
 
-        '6. close woorkbook
-        wb.Close(False, strFolder)
+        ' close workbook
+        wb.Close(False, strFile)
         ' The workbook is closed and released before Quit. The collections below let the runtime
         ' finalise leftover wrappers so the Excel process can end.
         mReleaseComObject(wb)
 
-        '7. quit application
+        ' quit application
         app.Quit()
 
-        '8 release com
+        ' release com
         mReleaseComObject(app)
         System.GC.WaitForPendingFinalizers()
         System.GC.Collect()
         Application.DoEvents()
 
-        System.Diagnostics.Process.Start(strFolder)
+        System.Diagnostics.Process.Start(strFile)
         mSetSystemInfo_V()
-        Return strFolder
+        Return strFile
     End Function
 
     Public Sub mReleaseComObject(ByVal o As Object)

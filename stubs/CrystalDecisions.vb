@@ -28,12 +28,6 @@ Namespace CrystalDecisions.Shared
     Public Class DiskFileDestinationOptions
         Public Property DiskFileName As String
     End Class
-
-    ''' <summary>
-    ''' Excel format options; mInit creates them and sets none
-    ''' </summary>
-    Public Class ExcelFormatOptions
-    End Class
 End Namespace
 
 Namespace CrystalDecisions.CrystalReports.Engine
