@@ -160,7 +160,7 @@ Public Module mInit
     ''' </summary>
     Public Sub mInitConfig()
         Try
-            Dim pathXmlConfig As Object = Application.StartupPath + "\Config\VELRIVIA.xml"
+            Dim pathXmlConfig As String = Application.StartupPath + "\Config\VELRIVIA.xml"
             Dim file As FileInfo = New FileInfo(pathXmlConfig)
             If Not file.Exists() Then
                 ' Without the config file the defaults declared above stay in effect. The empty
@@ -1029,13 +1029,12 @@ Public Module mInit
     Public Function mGetDateSQL(ByVal obj As Object) As String
         If obj Is Nothing Then Return String.Empty
         If obj = String.Empty Then Return String.Empty
-        Dim dateSQL As String = String.Empty
         ' A value that IsDate accepts is returned unchanged, not reformatted; anything else gives
         ' an empty string.
         If IsDate(obj) Then
             Return obj
         End If
-        Return dateSQL
+        Return String.Empty
     End Function
 
 #Region "ID new"
@@ -1499,7 +1498,7 @@ Public Module mInit
             If Not IsNumeric(taxcode) Then
                 Return False
             End If
-            Dim so1o3 As Long
+            Dim weightedSum As Long
             Dim chuso1 As String = ""
             Dim chuso2 As String = ""
             Dim chuso3 As String = ""
@@ -1549,11 +1548,11 @@ Public Module mInit
             ' 5, 3; the tenth digit must equal 10 minus the sum mod 11. Example: 123456789 gives
             ' 31+58+69+76+85+78+49+40+27 = 513, and 513 mod 11 = 7, so the tenth digit must be 3
             ' and 1234567893 passes.
-            so1o3 = 31 * CDbl(chuso1) + 29 * CDbl(chuso2) + 23 * CDbl(chuso3) + 19 * CDbl(chuso4) + 17 * CDbl(chuso5) + 13 * CDbl(chuso6) + 7 * CDbl(chuso7) + 5 * CDbl(chuso8) + 3 * CDbl(chuso9)
+            weightedSum = 31 * CDbl(chuso1) + 29 * CDbl(chuso2) + 23 * CDbl(chuso3) + 19 * CDbl(chuso4) + 17 * CDbl(chuso5) + 13 * CDbl(chuso6) + 7 * CDbl(chuso7) + 5 * CDbl(chuso8) + 3 * CDbl(chuso9)
             ' When the sum is divisible by 11 the expected value is 10, which no single digit
             ' equals, so such codes are rejected. For 13-digit codes, digits 11 to 13 only have to
             ' be numeric.
-            If CDbl(chuso10) <> (10 - (so1o3 Mod 11)) Then
+            If CDbl(chuso10) <> (10 - (weightedSum Mod 11)) Then
                 Return False
             End If
             Return True
